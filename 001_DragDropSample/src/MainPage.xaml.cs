@@ -1,11 +1,9 @@
 using System;
 using System.Windows;
 using System.Windows.Controls;
-using System.Windows.Ink;
-using System.Windows.Media.Animation;
 using Telerik.Windows.Controls;
 using Telerik.Windows.Controls.DragDrop;
-using DragDropSample.ViewModels;
+using DragDropSampleVB.DragDropSample.ViewModels;
 using Telerik.Windows.Controls.GridView;
 
 namespace DragDropSample
