@@ -1,5 +1,7 @@
 // Stand-in for the Silverlight browser plug-in: starts the App of the assembly named on the
-// command line, prints its items views as text and raises Exit when standard input ends.
+// command line, prints its items views as text, passes on a typed pointer gesture a line
+// ("<from view's x:Name> <item number as printed> <to view's x:Name>") and raises Exit when
+// standard input ends.
 using System;
 using System.Linq;
 using System.Reflection;
@@ -7,6 +9,7 @@ using System.Text;
 using System.Windows;
 using System.Windows.Controls;
 using Telerik.Windows.Controls;
+using Telerik.Windows.Controls.DragDrop;
 
 public static class Host
 {
@@ -16,7 +19,8 @@ public static class Host
         {
             var app = Start(Assembly.LoadFrom(args[0]));
             Console.Write(Show());
-            while (Console.ReadLine() != null) { }
+            for (string line; (line = Console.ReadLine()) != null; Console.Write(Show()))
+                Gesture(line);
             app.OnExit();
             return 0;
         }
@@ -32,6 +36,20 @@ public static class Host
         var app = (Application)Activator.CreateInstance(assembly.GetTypes().First(t => t.IsSubclassOf(typeof(Application))));
         app.OnStartup();
         return app;
+    }
+
+    // A press on the item's container, a move beyond the threshold, a move over the target view
+    // and the release there.
+    public static void Gesture(string line)
+    {
+        var words = line.Split(' ');
+        var root = Application.Current.RootVisual;
+        var item = ((ItemsControl)root.FindName(words[0])).Containers[int.Parse(words[1]) - 1];
+        var target = (FrameworkElement)root.FindName(words[2]);
+        RadDragAndDropManager.Press(item);
+        RadDragAndDropManager.Move(item, RadDragAndDropManager.DragStartThreshold + 1);
+        RadDragAndDropManager.Move(target, RadDragAndDropManager.DragStartThreshold + 1);
+        RadDragAndDropManager.Release();
     }
 
     // Each items view's x:Name, then a numbered line per item as the view shows it.

@@ -49,9 +49,78 @@ namespace Telerik.Windows.Controls.DragDrop
         public bool QueryResult { get; set; }
     }
 
+    // A press on an AllowDrag element, or inside one, and a move of more than DragStartThreshold
+    // start a drag. DragQuery and DragInfo travel from the root down to the dragged element,
+    // DropQuery and DropInfo from the destination up to the root; Handled ends the route.
     public static class RadDragAndDropManager
     {
+        static FrameworkElement pressed, dragged;
+        static DragDropOptions options;
+        static bool dropPossible;
+
         public static double DragStartThreshold { get; set; }
+
+        internal static void Press(FrameworkElement element)
+        {
+            pressed = Route(element).FirstOrDefault(e => Allows(e, "AllowDrag"));
+            dragged = null;
+        }
+
+        // A move over an element, the given distance in pixels away from the press.
+        internal static void Move(FrameworkElement over, double distance)
+        {
+            if (dragged == null && pressed != null && distance > DragStartThreshold)
+            {
+                dragged = pressed;
+                options = new DragDropOptions { Source = Route(dragged).FirstOrDefault(e => Allows(e, "AllowDrop")) };
+                if (!Raise("DragQuery", DragStatus.DragQuery))
+                    dragged = pressed = null;
+            }
+            if (dragged == null)
+                return;
+            options.Destination = Route(over).FirstOrDefault(e => Allows(e, "AllowDrop"));
+            dropPossible = Raise("DropQuery", DragStatus.DropDestinationQuery) && Raise("DragQuery", DragStatus.DropSourceQuery);
+            Raise("DropInfo", dropPossible ? DragStatus.DropPossible : DragStatus.DropImpossible);
+        }
+
+        internal static void Release()
+        {
+            if (dragged != null && dropPossible)
+            {
+                Raise("DropInfo", DragStatus.DropComplete);
+                Raise("DragInfo", DragStatus.DragComplete);
+            }
+            pressed = dragged = null;
+            dropPossible = false;
+        }
+
+        // The element and its parents up to the root.
+        static IEnumerable<FrameworkElement> Route(FrameworkElement element)
+        {
+            for (; element != null; element = element.Parent)
+                yield return element;
+        }
+
+        static bool Allows(FrameworkElement element, string name) => element.Values.GetValueOrDefault(name) is true;
+
+        static bool Raise(string name, DragStatus status)
+        {
+            options.Status = status;
+            var e = name.EndsWith("Query") ? new DragDropQueryEventArgs() : new DragDropEventArgs();
+            e.Options = options;
+            e.Source = e.OriginalSource = dragged;
+            var down = name.StartsWith("Drag");
+            var route = Route(down ? dragged : options.Destination).ToList();
+            if (down)
+                route.Reverse();
+            foreach (var element in route)
+            {
+                (element.Values.GetValueOrDefault(name) as EventHandler<DragDropEventArgs>)?.Invoke(element, e);
+                if (e.Handled)
+                    break;
+            }
+            return e is DragDropQueryEventArgs { QueryResult: true };
+        }
 
         public static void SetAllowDrop(FrameworkElement element, bool value) => element.Values["AllowDrop"] = value;
         public static void SetAllowDrag(FrameworkElement element, bool value) => element.Values["AllowDrag"] = value;

@@ -56,13 +56,13 @@ namespace DragDropSample
             if (e.Options.Status == DragStatus.DragComplete)
             {
                 System.Collections.IList items = null;
-                if (e.Options.Destination is ListBox)
+                if (e.Options.Source is ListBox)
                 {
-                    items = (e.Options.Destination as ListBox).ItemsSource as System.Collections.IList;
+                    items = (e.Options.Source as ListBox).ItemsSource as System.Collections.IList;
                 }
                 else
                 {
-                    items = (e.Options.Destination as RadGridView).ItemsSource as System.Collections.IList;
+                    items = (e.Options.Source as RadGridView).ItemsSource as System.Collections.IList;
                 }
                 items.Remove(e.Options.Payload);
             }

@@ -27,5 +27,30 @@ namespace DragDropSample.Tests
             }
             Assert.Equal(Enumerable.Range(1, 15).Select(i => "ListBox Item " + i), Titles("listBox"));
         }
+
+        [Fact]
+        public void DragMovesAnItemToTheOtherView()
+        {
+            Host.Start(typeof(App).Assembly);
+
+            Host.Gesture("listBox 3 gridView");
+            Assert.DoesNotContain("ListBox Item 3", Titles("listBox"));
+            Assert.Equal("ListBox Item 3", Titles("gridView").Last());
+
+            Host.Gesture("gridView 1 listBox");
+            Assert.DoesNotContain("GridView Item 1", Titles("gridView"));
+            Assert.Equal("GridView Item 1", Titles("listBox").Last());
+        }
+
+        [Fact]
+        public void DropOntoTheViewItCameFromChangesNothing()
+        {
+            Host.Start(typeof(App).Assembly);
+
+            Host.Gesture("listBox 3 listBox");
+            Host.Gesture("gridView 3 gridView");
+            Assert.Equal(Enumerable.Range(1, 15).Select(i => "ListBox Item " + i), Titles("listBox"));
+            Assert.Equal(Enumerable.Range(1, 15).Select(i => "GridView Item " + i), Titles("gridView"));
+        }
     }
 }

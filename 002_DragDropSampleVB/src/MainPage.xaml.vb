@@ -75,10 +75,10 @@ Partial Class MainPage
         If e.Options.Status = DragStatus.DragComplete Then
             Dim list As IList = Nothing
 
-            If Not e.Options.Destination Is Nothing AndAlso TypeOf e.Options.Destination Is ListBox Then
-                list = TryCast(TryCast(e.Options.Destination, ListBox).ItemsSource, IList)
+            If Not e.Options.Source Is Nothing AndAlso TypeOf e.Options.Source Is ListBox Then
+                list = TryCast(TryCast(e.Options.Source, ListBox).ItemsSource, IList)
             Else
-                list = TryCast(TryCast(e.Options.Destination, RadGridView).ItemsSource, IList)
+                list = TryCast(TryCast(e.Options.Source, RadGridView).ItemsSource, IList)
             End If
 
             list.Remove(e.Options.Payload)
