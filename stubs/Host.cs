@@ -34,8 +34,24 @@ public static class Host
     public static Application Start(Assembly assembly)
     {
         var app = (Application)Activator.CreateInstance(assembly.GetTypes().First(t => t.IsSubclassOf(typeof(Application))));
-        app.OnStartup();
+        Run(app.OnStartup);
         return app;
+    }
+
+    // An exception that escapes a step raises UnhandledException; unless a handler marks it
+    // Handled, it ends the host. Work posted to the dispatcher runs after the step.
+    public static void Run(Action step)
+    {
+        try { step(); }
+        catch (Exception e) when (Handled(e)) { }
+        Deployment.Current.Dispatcher.Run();
+    }
+
+    static bool Handled(Exception e)
+    {
+        var args = new ApplicationUnhandledExceptionEventArgs(e, false);
+        Application.Current.OnUnhandledException(args);
+        return args.Handled;
     }
 
     // A press on the item's container, a move beyond the threshold, a move over the target view
@@ -46,10 +62,13 @@ public static class Host
         var root = Application.Current.RootVisual;
         var item = ((ItemsControl)root.FindName(words[0])).Containers[int.Parse(words[1]) - 1];
         var target = (FrameworkElement)root.FindName(words[2]);
-        RadDragAndDropManager.Press(item);
-        RadDragAndDropManager.Move(item, RadDragAndDropManager.DragStartThreshold + 1);
-        RadDragAndDropManager.Move(target, RadDragAndDropManager.DragStartThreshold + 1);
-        RadDragAndDropManager.Release();
+        Run(() =>
+        {
+            RadDragAndDropManager.Press(item);
+            RadDragAndDropManager.Move(item, RadDragAndDropManager.DragStartThreshold + 1);
+            RadDragAndDropManager.Move(target, RadDragAndDropManager.DragStartThreshold + 1);
+            RadDragAndDropManager.Release();
+        });
     }
 
     // Each items view's x:Name, then a numbered line per item as the view shows it.
