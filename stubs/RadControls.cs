@@ -62,7 +62,7 @@ namespace Telerik.Windows.Controls.DragDrop
 
         internal static void Press(FrameworkElement element)
         {
-            pressed = Route(element).FirstOrDefault(e => Allows(e, "AllowDrag"));
+            pressed = Nearest(element, "AllowDrag");
             dragged = null;
         }
 
@@ -72,13 +72,13 @@ namespace Telerik.Windows.Controls.DragDrop
             if (dragged == null && pressed != null && distance > DragStartThreshold)
             {
                 dragged = pressed;
-                options = new DragDropOptions { Source = Route(dragged).FirstOrDefault(e => Allows(e, "AllowDrop")) };
+                options = new DragDropOptions { Source = Nearest(dragged, "AllowDrop") };
                 if (!Raise("DragQuery", DragStatus.DragQuery))
                     dragged = pressed = null;
             }
             if (dragged == null)
                 return;
-            options.Destination = Route(over).FirstOrDefault(e => Allows(e, "AllowDrop"));
+            options.Destination = Nearest(over, "AllowDrop");
             dropPossible = Raise("DropQuery", DragStatus.DropDestinationQuery) && Raise("DragQuery", DragStatus.DropSourceQuery);
             Raise("DropInfo", dropPossible ? DragStatus.DropPossible : DragStatus.DropImpossible);
         }
@@ -101,7 +101,9 @@ namespace Telerik.Windows.Controls.DragDrop
                 yield return element;
         }
 
-        static bool Allows(FrameworkElement element, string name) => element.Values.GetValueOrDefault(name) is true;
+        // The element, or the nearest of its parents, on which the attached property is True.
+        static FrameworkElement Nearest(FrameworkElement element, string allow) =>
+            Route(element).FirstOrDefault(e => e.Values.GetValueOrDefault(allow) is true);
 
         static bool Raise(string name, DragStatus status)
         {
