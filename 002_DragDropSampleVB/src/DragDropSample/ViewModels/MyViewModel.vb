@@ -14,7 +14,7 @@ Namespace DragDropSample.ViewModels
                 ' gives -2, two days before today.
                 item.DateCreated = DateTime.Today.AddDays(-i Mod 5)
                 ' For example, i = 3 gives 300 + 0.03 = 300.03.
-                item.Price = i * 100 + Convert.ToDouble(i) / 100
+                item.Price = i * 100 + i / 100
                 item.Title = String.Format("{0} {1}", name, i)
                 list.Add(item)
             Next
